@@ -13,7 +13,7 @@ Namespace My
 
         <Global.System.Diagnostics.DebuggerStepThroughAttribute()> _
         Protected Overrides Sub OnCreateMainForm()
-            Me.MainForm = Global.七七浏览器.Form5
+            Me.MainForm = Global.七七浏览器.Form1
         End Sub
     End Class
 
