@@ -24,12 +24,24 @@ int GetClientRect(int hwnd, RECT *rect)
     return 1;
 }
 
-/* hWndInsertAfter is not used: z-order is left as it is. X allows no window smaller than 1x1. */
+/* Mono wraps each handle's (client) window in a whole window, its parent, that holds the border:
+   that one is moved and sized, and the client window keeps the border's width and height.
+   hWndInsertAfter is not used: z-order is left as it is. X allows no window smaller than 1x1. */
 int SetWindowPos(int hwnd, int insertAfter, int x, int y, int cx, int cy, int flags)
 {
-    if (!hwnd || !display()) return 0;
-    if (!(flags & SWP_NOMOVE)) XMoveWindow(display(), hwnd, x, y);
-    if (!(flags & SWP_NOSIZE)) XResizeWindow(display(), hwnd, cx > 0 ? cx : 1, cy > 0 ? cy : 1);
+    Window root, whole, *children;
+    unsigned int count;
+    XWindowAttributes client, border;
+    if (!hwnd || !display() || !XQueryTree(display(), hwnd, &root, &whole, &children, &count)) return 0;
+    if (children) XFree(children);
+    if (!XGetWindowAttributes(display(), hwnd, &client) || !XGetWindowAttributes(display(), whole, &border)) return 0;
+    if (!(flags & SWP_NOMOVE)) XMoveWindow(display(), whole, x, y);
+    if (!(flags & SWP_NOSIZE)) {
+        cx = cx > border.width - client.width ? cx : border.width - client.width + 1;
+        cy = cy > border.height - client.height ? cy : border.height - client.height + 1;
+        XResizeWindow(display(), whole, cx, cy);
+        XResizeWindow(display(), hwnd, cx - border.width + client.width, cy - border.height + client.height);
+    }
     XSync(display(), False);
     return 1;
 }
