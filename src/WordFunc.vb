@@ -39,7 +39,7 @@ Module Wordfunc
 
     Public Sub play(ByVal file As String)
         Dim abc() As Byte = Nothing
-        LoadResData(file, abc)
+        If LoadResData(file, abc) <> "True" Then Exit Sub
         My.Computer.Audio.Stop()
         My.Computer.Audio.Play(abc, AudioPlayMode.WaitToComplete)
     End Sub
