@@ -38,10 +38,10 @@ Module Wordfunc
     End Function
 
     Public Sub play(ByVal file As String)
-        Dim abc() As Byte = Nothing
-        If LoadResData(file, abc) <> "True" Then Exit Sub
+        Dim SoundData() As Byte = Nothing
+        If LoadResData(file, SoundData) <> "True" Then Exit Sub
         My.Computer.Audio.Stop()
-        My.Computer.Audio.Play(abc, AudioPlayMode.WaitToComplete)
+        My.Computer.Audio.Play(SoundData, AudioPlayMode.WaitToComplete)
     End Sub
 
     Public Function Word(ByVal sSource As String, ByRef n As Integer) As String '返回字符串的第几个词
