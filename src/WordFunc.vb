@@ -47,10 +47,8 @@ Module Wordfunc
     Public Function Word(ByVal sSource As String, ByRef n As Integer) As String '返回字符串的第几个词
         If n < 1 Then n = 1
         Dim wordArr() As String
-        Dim I As Integer
         wordArr = Split(sSource, " ")
-        I = n - 1
-        Return wordArr(I)
+        Return wordArr(n - 1)
     End Function
 
     Public Function CutArray(ByRef A() As Object, ByVal x As Object) As Integer
